@@ -46,21 +46,21 @@ Public Class mclsCommDB
 
     '機能   ：取置モニター用シーケンスの次の番号
     Public Function pfcGetUritzSEQ_888() As Boolean
-        Dim objSEQ As Object = fncSQL_Scalar(" SELECT URITZSEQ_888.NEXTVAL FROM DUAL ")
-        If objSEQ Is Nothing Then
-            Return False
-        End If
-        mintUritzSEQ_888 = CInt(objSEQ)
-        Return True
+        Return fncGetSEQ("URITZSEQ_888", mintUritzSEQ_888)
     End Function
 
     '機能   ：移動伝票用シーケンスの次の番号
     Public Function pfcGetIdotzSEQ_888() As Boolean
-        Dim objSEQ As Object = fncSQL_Scalar(" SELECT IDOTZSEQ_888.NEXTVAL FROM DUAL ")
+        Return fncGetSEQ("IDOTZSEQ_888", mintIdotzSEQ_888)
+    End Function
+
+    '機能   ：シーケンス strSEQ の次の番号を intSEQ に
+    Private Function fncGetSEQ(ByVal strSEQ As String, ByRef intSEQ As Integer) As Boolean
+        Dim objSEQ As Object = fncSQL_Scalar(" SELECT " & strSEQ & ".NEXTVAL FROM DUAL ")
         If objSEQ Is Nothing Then
             Return False
         End If
-        mintIdotzSEQ_888 = CInt(objSEQ)
+        intSEQ = CInt(objSEQ)
         Return True
     End Function
 

@@ -10,12 +10,8 @@ Public Class ClsTRTZTest
 
     Private mstrConnect As String = New clsCommDB.mclsCommDB().Xml初期設定.Xml接続文字列
 
-    '取置クラスを作って接続し、2 行の取置 (店舗 intTENPO、区分 intKUBN) を用意する
-    Private Function fncNewTRTZ(ByVal intTENPO As Integer, Optional ByVal intKUBN As Integer = 1) As clsTRTZ.ClsTRTZ
-        subSQL_Exec("DELETE FROM TRTZM WHERE TENPO = @P0", intTENPO)
-        subSQL_Exec("DELETE FROM TRTZT WHERE TENPO = @P0", intTENPO)
-        subSQL_Exec("DELETE FROM IDOTZ WHERE TENPO = @P0", intTENPO)
-
+    '接続した取置クラス
+    Private Function fncOpenTRTZ() As clsTRTZ.ClsTRTZ
         Dim objTRTZ As New clsTRTZ.ClsTRTZ
         With objTRTZ
             .mcnnMate.ConnectionString = mstrConnect
@@ -23,6 +19,18 @@ Public Class ClsTRTZTest
             .mintKaisya = C_KAISYA
             .mstrPGMID = "TRTZTEST"
             .mlngTANTO = 77
+        End With
+        Return objTRTZ
+    End Function
+
+    '取置クラスを作って接続し、2 行の取置 (店舗 intTENPO、区分 intKUBN) を用意する
+    Private Function fncNewTRTZ(ByVal intTENPO As Integer, Optional ByVal intKUBN As Integer = 1) As clsTRTZ.ClsTRTZ
+        subSQL_Exec("DELETE FROM TRTZM WHERE TENPO = @P0", intTENPO)
+        subSQL_Exec("DELETE FROM TRTZT WHERE TENPO = @P0", intTENPO)
+        subSQL_Exec("DELETE FROM IDOTZ WHERE TENPO = @P0", intTENPO)
+
+        Dim objTRTZ As clsTRTZ.ClsTRTZ = fncOpenTRTZ()
+        With objTRTZ
             .mudtKey.intS_DATE = C_S_DATE
             .mudtKey.intTENPO = intTENPO
             .mudtKey.intREGNO = 1
@@ -55,13 +63,8 @@ Public Class ClsTRTZTest
 
     '同じ伝票を読み直した新しい取置クラス
     Private Function fncReadTRTZ(ByVal objTRTZ As clsTRTZ.ClsTRTZ) As clsTRTZ.ClsTRTZ
-        Dim objRead As New clsTRTZ.ClsTRTZ
+        Dim objRead As clsTRTZ.ClsTRTZ = fncOpenTRTZ()
         With objRead
-            .mcnnMate.ConnectionString = mstrConnect
-            .mcnnMate.Open()
-            .mintKaisya = C_KAISYA
-            .mstrPGMID = "TRTZTEST"
-            .mlngTANTO = 77
             .mudtKey = objTRTZ.mudtKey
             .mudtKey.intREGNO = 0
             .mudtKey.lngCCD = 0
