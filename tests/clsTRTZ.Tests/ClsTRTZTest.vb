@@ -112,7 +112,7 @@ Public Class ClsTRTZTest
     Public Sub Check_CountsLiveHeaderAndParentLines()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(101)
         Assert.True(objTRTZ.FncTRTZ_Insert_Syori())
-        subSQL_Exec("UPDATE TRTZM SET DELDATE = 1 WHERE TENPO = @P0 AND GYO = 1", 101)
+        subSQL_Exec("UPDATE TRTZM SET DELDATE = @P1 WHERE TENPO = @P0 AND GYO = @P2", 101, 1, 1)
         With objTRTZ
             Assert.Equal(1, .FncTRTZ_Check(False))
             .mintGyo = 2
@@ -184,7 +184,7 @@ Public Class ClsTRTZTest
         Assert.Contains("取置店舗 : 104", fncLastLog(objTRTZ))
         Assert.EndsWith("2件追加登録しました。", fncLastLog(objTRTZ))
 
-        subSQL_Exec("UPDATE TRTZM SET PACKFLAG = 1 WHERE TENPO = 104 AND GYO = 2")
+        subSQL_Exec("UPDATE TRTZM SET PACKFLAG = @P1 WHERE TENPO = @P0 AND GYO = @P2", 104, 1, 2)
         Dim objRead As clsTRTZ.ClsTRTZ = fncReadTRTZ(objTRTZ)
         With objRead
             Assert.Equal(2, .mintM_Raed_Max)
@@ -261,9 +261,9 @@ Public Class ClsTRTZTest
         objRead.mudtKey.intDDATE = 20261220
         Assert.True(objRead.FncTRTZ_Torioki_Syori())
 
-        Dim dtbM As DataTable = fncSQL_Table("SELECT * FROM TRTZM WHERE TENPO = @P0 AND KUBN = 2 AND DDATE = 20261220", 107)
+        Dim dtbM As DataTable = fncSQL_Table("SELECT * FROM TRTZM WHERE TENPO = @P0 AND KUBN = @P1 AND DDATE = @P2", 107, 2, 20261220)
         Assert.Equal(2, dtbM.Rows.Count)
-        Assert.Equal(1, fncSQL_Table("SELECT * FROM TRTZT WHERE TENPO = @P0 AND KUBN = 2 AND DDATE = 20261220", 107).Rows.Count)
+        Assert.Equal(1, fncSQL_Table("SELECT * FROM TRTZT WHERE TENPO = @P0 AND KUBN = @P1 AND DDATE = @P2", 107, 2, 20261220).Rows.Count)
         Dim dtbIDO As DataTable = fncSQL_Table("SELECT * FROM IDOTZ WHERE TENPO = @P0", 107)
         Assert.Equal(1, dtbIDO.Rows.Count)
         Assert.Equal(12, CInt(dtbIDO.Rows(0)("KUBN")))
@@ -284,8 +284,8 @@ Public Class ClsTRTZTest
         Assert.True(objTRTZ.Fnc顧客番号変更(600108, 700108, 500108))
         objTRTZ.mtrnOracle.Commit()
 
-        Assert.Equal(2, fncSQL_Table("SELECT * FROM TRTZM WHERE TENPO = @P0 AND KYAKU = 600108 AND CCD = 700108", 108).Rows.Count)
-        Assert.Equal(1, fncSQL_Table("SELECT * FROM TRTZT WHERE TENPO = @P0 AND KYAKU = 600108 AND CCD = 700108", 108).Rows.Count)
+        Assert.Equal(2, fncSQL_Table("SELECT * FROM TRTZM WHERE TENPO = @P0 AND KYAKU = @P1 AND CCD = @P2", 108, 600108, 700108).Rows.Count)
+        Assert.Equal(1, fncSQL_Table("SELECT * FROM TRTZT WHERE TENPO = @P0 AND KYAKU = @P1 AND CCD = @P2", 108, 600108, 700108).Rows.Count)
         Assert.Equal(1, fncSQL_Table("SELECT * FROM REQODR WHERE KYAKU = @P0", 600108).Rows.Count)
         Assert.Equal(0, fncSQL_Table("SELECT * FROM REQODR WHERE KYAKU = @P0", 500108).Rows.Count)
     End Sub
@@ -318,7 +318,7 @@ Public Class ClsTRTZTest
         Assert.Equal("Aあいうえ", CStr(dtbM.Rows(0)("COLOR")))
         Assert.Equal("XXXXXXXXXX", CStr(dtbM.Rows(0)("SSIZE")))
         Assert.Equal("レッドワイ", CStr(dtbM.Rows(1)("COLOR")))
-        Assert.Equal("Aあいうえ", CStr(fncSQL_Table("SELECT COLOR FROM IDOTZ WHERE TENPO = @P0 AND GYO = 1", 110).Rows(0)(0)))
+        Assert.Equal("Aあいうえ", CStr(fncSQL_Table("SELECT COLOR FROM IDOTZ WHERE TENPO = @P0 AND GYO = @P1", 110, 1).Rows(0)(0)))
     End Sub
 
     '11. 書込みエラー: その呼び出しの書込みをすべて戻し、False を返し、SQL をログに出す
@@ -373,7 +373,7 @@ Public Class ClsTRTZTest
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(123)
         objTRTZ.mudtM(1).intchkDelete = 1
         Assert.True(objTRTZ.FncTRTZ_Insert_Syori(True))
-        Assert.Equal(1, fncSQL_Table("SELECT * FROM IDOTZ WHERE TENPO = @P0 AND HINBAN = 'HIN2'", 123).Rows.Count)
+        Assert.Equal(1, fncSQL_Table("SELECT * FROM IDOTZ WHERE TENPO = @P0 AND HINBAN = @P1", 123, "HIN2").Rows.Count)
         Assert.Equal(1, fncSQL_Table("SELECT * FROM IDOTZ WHERE TENPO = @P0", 123).Rows.Count)
         Assert.True(objTRTZ.FncTRTZ_Insert_Syori())
 
@@ -404,7 +404,7 @@ Public Class ClsTRTZTest
         Assert.True(objRead.FncTRTZ_Update_Syori())
 
         Assert.Equal(0, fncSQL_Table("SELECT * FROM TRTZT WHERE TENPO = @P0", 124).Rows.Count)
-        Assert.Equal(0, fncSQL_Table("SELECT * FROM TRTZM WHERE TENPO = @P0 AND DELDATE = 0", 124).Rows.Count)
+        Assert.Equal(0, fncSQL_Table("SELECT * FROM TRTZM WHERE TENPO = @P0 AND DELDATE = @P1", 124, 0).Rows.Count)
         Assert.EndsWith("0件追加登録しました。 ,0件変更登録しました。 ,2件削除登録しました。", fncLastLog(objRead))
     End Sub
 
