@@ -94,13 +94,8 @@ Public Class OracleCommand
         End Set
     End Property
 
-    Private mcnnOracle As OracleConnection
-    Public Property Connection As OracleConnection
-        Get
-            Return mcnnOracle
-        End Get
+    Public WriteOnly Property Connection As OracleConnection
         Set(ByVal value As OracleConnection)
-            mcnnOracle = value
             mcmdMySql.Connection = value.mcnnMySql
         End Set
     End Property
