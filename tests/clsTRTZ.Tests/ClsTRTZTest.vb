@@ -340,12 +340,13 @@ Public Class ClsTRTZTest
         Assert.Equal(1, CInt(fncTRTZM(111).Rows(0)("GYO")))
     End Sub
 
-    '符号: 返品 (KUBN 2) は数量・計上額を反転して保存し単価はそのまま。
-    '取置 (KUBN 1) の値引は読むと反転して持ち、そのまま保存すると同じ値
+    '符号: 返品 (KUBN 2) は数量・計上額を反転して保存し単価はそのまま。振替でも移動伝票は書かない。
+    '取置 (KUBN 1) の値引は読むと反転して持ち、そのまま保存すると同じ値。変更だけの保存でもヘッドは残る
     <Fact>
     Public Sub SignRule_ReturnsNegatedAndDiscountRoundTrips()
         Dim objReturn As clsTRTZ.ClsTRTZ = fncNewTRTZ(121, 2)
-        Assert.True(objReturn.FncTRTZ_Insert_Syori())
+        Assert.True(objReturn.FncTRTZ_Insert_Syori(True))
+        Assert.Equal(0, fncSQL_Table("SELECT * FROM IDOTZ WHERE TENPO = @P0", 121).Rows.Count)
         With fncTRTZM(121).Rows(1)
             Assert.Equal(-2D, CDec(.Item("KOSU")))
             Assert.Equal(-2000D, CDec(.Item("DKEI")))
@@ -365,6 +366,7 @@ Public Class ClsTRTZTest
             Assert.Equal(1D, CDec(.Item("KOSU")))
             Assert.Equal(1000D, CDec(.Item("DKEI")))
         End With
+        Assert.Equal(3000D, CDec(fncSQL_Table("SELECT DATA1 FROM TRTZT WHERE TENPO = @P0", 122).Rows(0)(0)))
     End Sub
 
     'GYO: 削除印の明細は登録も移動伝票もしない。論理削除した GYO は後の追加で使わない
@@ -392,11 +394,16 @@ Public Class ClsTRTZTest
         Assert.Equal(0, CInt(dtbM.Rows(2)("DELDATE")))
     End Sub
 
-    'ヘッド: 全明細を削除した修正保存ではヘッドを作り直さない
+    'ヘッド: 全明細に削除印の登録、全明細を削除した修正保存ではヘッドを作り直さない
     <Fact>
     Public Sub Header_NotRebuiltWhenEveryLineDeleted()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(124)
         Assert.True(objTRTZ.FncTRTZ_Insert_Syori())
+        objTRTZ.mudtM(1).intchkDelete = 1
+        objTRTZ.mudtM(2).intchkDelete = 1
+        objTRTZ.mudtT(1).DecDATA1 = 7000
+        Assert.True(objTRTZ.FncTRTZ_Insert_Syori())
+        Assert.Equal(3000D, CDec(fncSQL_Table("SELECT DATA1 FROM TRTZT WHERE TENPO = @P0", 124).Rows(0)(0)))
 
         Dim objRead As clsTRTZ.ClsTRTZ = fncReadTRTZ(objTRTZ)
         objRead.mudtM(1).intchkDelete = 1
