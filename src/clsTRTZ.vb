@@ -648,8 +648,10 @@ Public Class ClsTRTZ
                 '行に値がある場合
                 If mudtM(intLine).intGYO > 0 Then
                     If mudtM(intLine).intchkDelete = 0 Then
-                        ' BGYO is cleared, so updated lines are stored as parent lines.
-                        mudtM(intLine).intBGYO = 0
+                        '詰合フラグがない場合は子品明細行をクリア
+                        If mudtM(intLine).intPACKFLAG = 0 Then
+                            mudtM(intLine).intBGYO = 0
+                        End If
                         If FncTRTZM_Update_SUB(intLine) = True Then
                             intSyori = 2
                         Else
@@ -1134,7 +1136,7 @@ Public Class ClsTRTZ
     '***************************************************************************
     Private Function FncTRTZMLast_Gyo_Get() As Boolean
 
-        ' Sets mintLast_GYO to the highest parent GYO of the slip, or 0 when there is none.
+        ' Sets mintLast_GYO to the highest GYO of the slip, or 0 when there is none.
         ' All key fields must match exactly; zero is not treated as "any" here.
         Dim Rtn As Boolean = True
 
@@ -1151,9 +1153,8 @@ Public Class ClsTRTZ
         mstrSQL &= "   AND KUBN   = " & mudtKey.intKUBN
         mstrSQL &= "   AND KYAKU  = " & mudtKey.lngKYAKU
         mstrSQL &= "   AND DENP   = " & mudtKey.intDENP
-        ' DELDATE is not filtered, so soft-deleted lines are counted too. A new line therefore
-        ' never reuses the GYO of a deleted one. Child lines (BGYO not 0) are left out.
-        mstrSQL &= "   AND BGYO    = 0 "
+        ' DELDATE and BGYO are not filtered, so soft-deleted lines and child lines are counted
+        ' too. A new line therefore never reuses the GYO of a deleted or child line.
 
         '確定されたSQL文をOracleに渡し実行する
         If fncSQL_Read_Exec() = True Then

@@ -150,6 +150,11 @@ Public Class ClsTRTZTest
         Assert.Equal(1, CInt(dtbT.Rows(0)("GYO")))
         Assert.Equal("取置メモ", CStr(dtbT.Rows(0)("MEMO1")))
         Assert.EndsWith("2件追加登録しました。", fncLastLog(objTRTZ))
+
+        '子品明細 (GYO 2) のある伝票への追加は GYO 3 から
+        objTRTZ.mintM_udt_Max = 1
+        Assert.True(objTRTZ.FncTRTZ_Insert_Syori())
+        Assert.Equal(3, CInt(fncTRTZM(102).Rows(2)("GYO")))
     End Sub
 
     '3. 振替登録: 明細ごとに IDOTZ の KUBN 11 (数量・計上額は符号反転)、呼び出しごとに新しい番号
@@ -230,6 +235,19 @@ Public Class ClsTRTZTest
         Assert.Equal("NEW", CStr(dtbM.Rows(2)("HINBAN")))
         Assert.Equal(5000D, CDec(fncSQL_Table("SELECT DATA1 FROM TRTZT WHERE TENPO = @P0", 105).Rows(0)(0)))
         Assert.EndsWith("1件追加登録しました。 ,1件変更登録しました。 ,1件削除登録しました。", fncLastLog(objRead))
+
+        '読み直した子品明細 (GYO 3) は親の行を保ち、追加は GYO 4
+        subSQL_Exec("UPDATE TRTZM SET BGYO = @P1, PACKFLAG = @P1 WHERE TENPO = @P0 AND GYO = @P2", 105, 1, 3)
+        Dim objPack As clsTRTZ.ClsTRTZ = fncReadTRTZ(objTRTZ)
+        With objPack
+            ReDim Preserve .mudtM(3)
+            .mudtM(3).strHINBAN = "NEW2"
+            .mintM_udt_Max = 3
+            Assert.True(.FncTRTZ_Update_Syori())
+        End With
+        dtbM = fncTRTZM(105)
+        Assert.Equal(1, CInt(dtbM.Rows(2)("BGYO")))
+        Assert.Equal(4, CInt(dtbM.Rows(3)("GYO")))
     End Sub
 
     '6. 削除: 指定した明細だけを論理削除し、ヘッドを物理削除
