@@ -306,7 +306,9 @@ Public Class ClsTRTZ
             FncTRTZ_Check = -1
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then
+            mdrdMate.Close()
+        End If
 
     End Function
 
@@ -1126,7 +1128,9 @@ Public Class ClsTRTZ
         Else
             Rtn = False
         End If
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then
+            mdrdMate.Close()
+        End If
         FncTRTZM_Data_Get = Rtn
 
     End Function
@@ -1172,7 +1176,9 @@ Public Class ClsTRTZ
         Else
             Rtn = False
         End If
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then
+            mdrdMate.Close()
+        End If
 
         Return Rtn
 
@@ -1582,7 +1588,9 @@ Public Class ClsTRTZ
         Else
             Rtn = False
         End If
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then
+            mdrdMate.Close()
+        End If
         FncTRTZT_Data_Get = Rtn
 
     End Function
