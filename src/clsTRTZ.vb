@@ -181,8 +181,8 @@ Public Class ClsTRTZ
         Fncバイトカット = ""
 
         'まず文字コードを設定（シフトJIS）
-        Dim result As System.Text.Encoding
-        result = System.Text.Encoding.GetEncoding("Shift_JIS")
+        Dim objEncoding As System.Text.Encoding
+        objEncoding = System.Text.Encoding.GetEncoding("Shift_JIS")
 
         ' In VB an empty string equals Nothing, so both return "".
         If strDATA = Nothing Then
@@ -190,7 +190,7 @@ Public Class ClsTRTZ
         Else
 
             'はじめはデータのバイト数をチェック
-            intBuf = result.GetByteCount(strDATA)
+            intBuf = objEncoding.GetByteCount(strDATA)
 
             ' Text that already fits is returned unchanged.
             If intBuf <= intBYTE Then
@@ -199,15 +199,15 @@ Public Class ClsTRTZ
             Else
                 '読み取ったデータのバイト数が処理バイト数より大きい場合は
                 Dim buf() As Byte                               'byte型配列
-                buf = result.GetBytes(strDATA)                  '文字をbyte型配列に変換
+                buf = objEncoding.GetBytes(strDATA)             '文字をbyte型配列に変換
                 ' Example with a 10-byte limit: six full-width characters are 12 bytes, and
                 ' the first 10 bytes decode to five whole characters.
-                strBuf = result.GetString(buf, 0, intBYTE)      '取得したいバイト数分文字取得
+                strBuf = objEncoding.GetString(buf, 0, intBYTE) '取得したいバイト数分文字取得
 
                 'バイト数をカットした時に日本語（漢字など）の途中でカットされると文字化けするため、
                 '文字列の最後の文字が文字化けした場合は一文字削除する
                 If strBuf.EndsWith("・") Then
-                    strBuf = result.GetString(buf, 0, intBYTE - 1)  '取得したいバイト数－１分文字取得
+                    strBuf = objEncoding.GetString(buf, 0, intBYTE - 1)  '取得したいバイト数－１分文字取得
                 End If
 
                 '関数に設定
