@@ -778,7 +778,6 @@ Public Class ClsTRTZ
     Function FncSQL_Write_Exec() As Boolean
         ' Runs mstrSQL inside mtrnOracle. The affected row count is not checked, so a
         ' statement that matches no row still counts as success.
-        Dim intRcd As Integer
 
         'SQL文実行
         Try
@@ -789,7 +788,7 @@ Public Class ClsTRTZ
                 .CommandText = mstrSQL
             End With
 
-            intRcd = mcmdMate.ExecuteNonQuery()
+            mcmdMate.ExecuteNonQuery()
             FncSQL_Write_Exec = True
         Catch objException As Exception
             ' Any failed write rolls back the whole transaction here. Callers only stop their
