@@ -107,7 +107,7 @@ Public Class ClsTRTZTest
         Return IO.File.ReadAllLines(objTRTZ.mobjcommDB.Xml初期設定.Xmlログファイル).Last()
     End Function
 
-    '1. 件数チェック: 生きているヘッド・親明細の件数、0 のキー項目は何にでも合う
+    '件数チェック: 生きているヘッド・親明細の件数、0 のキー項目は何にでも合う
     <Fact>
     Public Sub Check_CountsLiveHeaderAndParentLines()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(101)
@@ -127,7 +127,7 @@ Public Class ClsTRTZTest
         End With
     End Sub
 
-    '2. 取置登録: GYO は 1 から、詰合フラグがなければ子品明細行をクリア、ヘッドの GYO は位置
+    '取置登録: GYO は 1 から、詰合フラグがなければ子品明細行をクリア、ヘッドの GYO は位置
     <Fact>
     Public Sub Register_InsertsLinesAndHeaderAndLogs()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(102)
@@ -157,7 +157,7 @@ Public Class ClsTRTZTest
         Assert.Equal(3, CInt(fncTRTZM(102).Rows(2)("GYO")))
     End Sub
 
-    '3. 振替登録: 明細ごとに IDOTZ の KUBN 11 (数量・計上額は符号反転)、呼び出しごとに新しい番号
+    '振替登録: 明細ごとに IDOTZ の KUBN 11 (数量・計上額は符号反転)、呼び出しごとに新しい番号
     <Fact>
     Public Sub RegisterWithTransfer_WritesNegatedMoveEntries()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(103)
@@ -181,7 +181,7 @@ Public Class ClsTRTZTest
         Assert.Equal(2D, CDec(fncTRTZM(103).Rows(1)("KOSU")))
     End Sub
 
-    '4. 取置登録して読み直す: 2 行とも GYO 1, 2、カラー名は 10 バイト、ログに登録件数
+    '取置登録して読み直す: 2 行とも GYO 1, 2、カラー名は 10 バイト、ログに登録件数
     <Fact>
     Public Sub Read_ReturnsRegisteredLinesAndHeader()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(104)
@@ -206,7 +206,7 @@ Public Class ClsTRTZTest
         End With
     End Sub
 
-    '5. 修正保存: 変更・削除・追加 (最後の GYO の次)、ヘッドの作り直し、3 つの件数のログ
+    '修正保存: 変更・削除・追加 (最後の GYO の次)、ヘッドの作り直し、3 つの件数のログ
     <Fact>
     Public Sub SaveEdits_UpdatesDeletesAndInsertsLines()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(105)
@@ -250,7 +250,7 @@ Public Class ClsTRTZTest
         Assert.Equal(4, CInt(dtbM.Rows(3)("GYO")))
     End Sub
 
-    '6. 削除: 指定した明細だけを論理削除し、ヘッドを物理削除
+    '削除: 指定した明細だけを論理削除し、ヘッドを物理削除
     <Fact>
     Public Sub Delete_SoftDeletesListedLinesAndRemovesHeader()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(106)
@@ -267,7 +267,7 @@ Public Class ClsTRTZTest
         Assert.EndsWith("1件削除登録しました。", fncLastLog(objRead))
     End Sub
 
-    '7. 引渡: 明細とヘッドの区分・対象日を変え、削除印のない明細に KUBN 12 の移動伝票
+    '引渡: 明細とヘッドの区分・対象日を変え、削除印のない明細に KUBN 12 の移動伝票
     <Fact>
     Public Sub HandOver_MovesSlipToKubnAndWritesMoveEntries()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(107)
@@ -290,7 +290,7 @@ Public Class ClsTRTZTest
         Assert.Contains("引渡", fncLastLog(objRead))
     End Sub
 
-    '8. 顧客番号変更: 呼び出し元のトランザクションで TRTZM・TRTZT・REQODR の顧客番号を移す
+    '顧客番号変更: 呼び出し元のトランザクションで TRTZM・TRTZT・REQODR の顧客番号を移す
     <Fact>
     Public Sub CustomerChange_MovesRowsToNewNumber()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(108)
@@ -308,7 +308,7 @@ Public Class ClsTRTZTest
         Assert.Equal(0, fncSQL_Table("SELECT * FROM REQODR WHERE KYAKU = @P0", 500108).Rows.Count)
     End Sub
 
-    '9. DataTable への読み込み: 件数を返し、失敗は -1 とエラーログ
+    'DataTable への読み込み: 件数を返し、失敗は -1 とエラーログ
     <Fact>
     Public Sub DataTable_LoadsRowsOrReturnsMinusOne()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(109)
@@ -324,7 +324,7 @@ Public Class ClsTRTZTest
         Assert.EndsWith("ERR ,clsTRTZ ,SQL : SELECT NOCOLUMN FROM TRTZM", fncLastLog(objTRTZ))
     End Sub
 
-    '10. 名称カット: カラー名・サイズ名は Shift_JIS 10 バイト、途中で切れた全角文字は落とす
+    '名称カット: カラー名・サイズ名は Shift_JIS 10 バイト、途中で切れた全角文字は落とす
     <Fact>
     Public Sub NamesCut_StoresTenShiftJisBytes()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(110)
@@ -339,7 +339,7 @@ Public Class ClsTRTZTest
         Assert.Equal("Aあいうえ", CStr(fncSQL_Table("SELECT COLOR FROM IDOTZ WHERE TENPO = @P0 AND GYO = @P1", 110, 1).Rows(0)(0)))
     End Sub
 
-    '11. 書込みエラー: その呼び出しの書込みをすべて戻し、False を返し、SQL をログに出す
+    '書込みエラー: その呼び出しの書込みをすべて戻し、False を返し、SQL をログに出す
     <Fact>
     Public Sub FailingWrite_RollsBackCallAndLogsSql()
         Dim objTRTZ As clsTRTZ.ClsTRTZ = fncNewTRTZ(111)
