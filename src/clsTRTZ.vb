@@ -626,7 +626,6 @@ Public Class ClsTRTZ
     Public Function FncTRTZ_Update_Syori() As Boolean
         Dim Rtn As Boolean = True
         Dim intLine As Integer
-        Dim intSyori As Integer
 
         Rtn = True
 
@@ -655,14 +654,12 @@ Public Class ClsTRTZ
                             mudtM(intLine).intBGYO = 0
                         End If
                         If FncTRTZM_Update_SUB(intLine) = True Then
-                            intSyori = 2
                         Else
                             Rtn = False '更新処理なし
                             Exit For
                         End If
                     Else
                         If FncTRTZM_Delete_SUB(intLine) = True Then
-                            intSyori = 3
                         Else
                             Rtn = False
                             Exit For
@@ -678,7 +675,6 @@ Public Class ClsTRTZ
                         mudtM(intLine).intGYO = mintLast_GYO
                         mudtM(intLine).intBGYO = 0
                         If FncTRTZM_Insert_SUB(intLine) = True Then
-                            intSyori = 1
                         Else
                             Rtn = False    '追加処理なし
                             Exit For
